@@ -1,0 +1,224 @@
+Partial Public Class FFirst
+    Inherits System.Windows.Forms.Form
+
+    ''' <summary>
+    ''' Copies the template named on the sheet, saves the copy as the output .doc, runs each
+    ''' find/replace pair, then saves and arranges the Word and Excel windows.
+    ''' </summary>
+    Private Sub CaseGenerate()
+        Dim Word, WordFind, Cmd1, FilePath, PDFName, WordName As String
+        Dim Cmd2() As String
+        Dim WordX, WordY, WordA, WordB, WordJ, WordK As Long
+        Dim CTime, TmpC, TmpD, TmpCol, TmpRow, TmpVRow, TmpVCol, TmpShell, WordApp As Object
+        Dim TmpI As Integer
+
+        CTime = Now()
+        FilePath = AppPath
+        ' Without the Excel automation object nothing can be read, so the process is killed and
+        ' the whole application ends.
+        If XlsApp Is Nothing Then
+            Beep()
+            GetPidAndKillIt("", XLSPID, True, "Dot", True, False, False)
+            End
+            Exit Sub
+        End If
+Label001:
+        Cmd1 = GetSetting(AppTitle, "Default", "Cmd", "")
+        Cmd2 = Split(Cmd1, vbCr)
+        SheetName = Cmd2(0)
+        ' From here on, errors are skipped silently. A failed read leaves its variable at 0 or
+        ' Nothing, which the later checks rely on.
+        On Error Resume Next
+        ' The current cell is kept so it can be selected again at the end.
+        WordA = XlsApp.selection.row
+        On Error Resume Next
+        WordX = XlsApp.selection.column
+        On Error Resume Next
+        XlsWrkBook.Sheets(SheetName).UsedRange.Select()
+        WordB = XlsWrkBook.Sheets(SheetName).UsedRange.Row
+        WordY = XlsWrkBook.Sheets(SheetName).UsedRange.Column
+        ' Last used row is the first row plus the count minus 1. For example, a range starting at
+        ' row 2 with 10 rows gives 11.
+        WordK = (WordB + XlsWrkBook.Sheets(SheetName).UsedRange.RowS.Count - 1)
+        WordJ = (WordY + XlsWrkBook.Sheets(SheetName).UsedRange.Columns.Count - 1)
+        XlsWrkBook.Sheets(SheetName).Range("A1").Select()
+
+        ' A zero bound means the range could not be read. Enter and Tab are sent to Excel, and the
+        ' read is retried until all four bounds are non-zero.
+        If (WordB * WordK * WordY * WordJ) = 0 Then
+            BringWindowToTop(XLSWnd)
+            SetForegroundWindow(XLSWnd)
+            TmpShell = CreateObject("Wscript.Shell")
+            TmpShell.SendKeys("{ENTER}")
+            TmpShell.Sleep(200)
+            TmpShell.SendKeys("{TAB}")
+            GoTo Label001
+        End If
+        ' The template name is in the range's fourth row and the output name in its fifth, both in
+        ' the second column.
+        Word = AppPath & XlsWrkBook.Sheets(SheetName).Cells(WordB + 3, WordY + 1).value & ".dot"
+        SetAttr(Word, vbNormal)
+        PDFName = XlsWrkBook.Sheets(SheetName).Cells(WordB + 4, WordY + 1).value & ".doc"
+        On Error Resume Next
+        Kill(AppPath + "\" + PDFName)
+        ' Errors 70, 75 and 55 mean the old output file is locked or still open.
+        If Err.Number = 70 Or Err.Number = 75 Or Err.Number = 55 Then
+            XlsApp.Visible = 0
+            Rc = MsgBox("请关闭输出文件后再行生成本案！" + vbCrLf + "是——强制关闭后台运行的Word程序，并继续执行" + vbCrLf + "否——强制关闭后台运行的Word程序", vbYesNoCancel Or vbCritical, "消息")
+6:
+            ' Yes and No both close the Word document, but only Yes goes on.
+            If Rc <> vbCancel Then
+                GetCursorPos(CurPos)
+                ShutDoc(objWordP, objWordDoc)
+                SaveSetting("CaseAutoGenerator", "Default", "cmd", "")
+                objWordP.visible = 1
+                SetCursorPos(CurPos.x, CurPos.y)
+            End If
+            If Rc <> vbYes Then
+                Exit Sub
+            End If
+        End If
+88:
+        XlsApp.Visible = 1
+        On Error Resume Next
+        WordApp = GetObject(, "Word.Application")
+        On Error Resume Next
+        WordApp.visible = 0
+        ' Both references are cleared here, so a new Word instance is always created below.
+        objWordP = Nothing
+        objWordDoc = Nothing
+        On Error Resume Next
+        On Error Resume Next
+        If objWordP Is Nothing Then
+            objWordP = CreateObject("Word.Application")
+        End If
+        If objWordP Is Nothing Then
+            MsgBox("未安装Office Word应用程序，功能禁用！", vbCritical, "消息")
+            XlsApp.activesheet.cmddo.visible = 0
+            Exit Sub
+        End If
+99:
+        On Error Resume Next
+        objWordP.DisplayAlerts = 0
+        FileCopy(Word, AppPath + "Dot.bak")
+        objWordP.visible = 1
+        On Error Resume Next
+        Kill(objWordP.startuppath & "\Powerword.dot")
+        WordVer = objWordP.version
+77:
+        ' The counter prefix gives each run its own file name. With WordI = 3 and "A.dot", the
+        ' copy is WordDir & "3A.dot".
+        Pos = InStrRev(Word, "\")
+        TmpC = Mid(Word, Pos + 1)
+        FileCopy(Word, WordDir + CStr(WordI) & TmpC)
+        Word = WordDir + CStr(WordI) & TmpC
+        WordI = WordI + 1
+        On Error Resume Next
+        objWordDoc = objWordP.Documents.Open(Word)
+        If objWordDoc Is Nothing Then objWordDoc = objWordP.Documents.Open(AppPath + Word)
+        objWordP.visible = 1
+        On Error Resume Next
+        ' After SaveAs the open document is the output file, so the Save at the end writes there.
+        objWordDoc.SaveAs(AppPath + "\" + PDFName)
+        On Error Resume Next
+        objWordP.ActiveWindow.Left = 0
+        On Error Resume Next
+        objWordP.ActiveWindow.Top = 0
+        On Error Resume Next
+        objWordP.ActiveWindow.Width = Screen.PrimaryScreen.Bounds.Width  '设置
+        On Error Resume Next
+        objWordP.ActiveWindow.Height = Screen.PrimaryScreen.Bounds.Height
+        GetPidAndKillIt("", WordPID, False, "", False, True, True)
+        If InStr(WordPIDs, CStr(WordPID)) = 0 Then WordPIDs = WordPIDs + CStr(WordPID) + Chr(0)
+        objWordP.Visible = 1
+        On Error Resume Next
+        On Error Resume Next
+        objWordDoc.ActiveWindow.Activate()
+        TmpC = FindWindow(vbNullString, objWordDoc.name & " - Microsoft Word")
+        If WordWnd = 0 Then
+            WordWnd = TmpC
+            WordCap = objWordDoc.name
+        End If
+        SetForegroundWindow(WordWnd)
+        BringWindowToTop(WordWnd)
+        On Error Resume Next
+        ' Stops at the first row where the next four cells down in the find column are all empty.
+        For TmpC = WordB + 5 To WordK Step 1
+            TmpVRow = XlsWrkBook.Sheets(SheetName).Cells(TmpC + 4, WordY).Value
+            TmpRow = XlsWrkBook.Sheets(SheetName).Cells(TmpC + 3, WordY).Value
+            TmpCol = XlsWrkBook.Sheets(SheetName).Cells(TmpC + 2, WordY).Value
+            TmpVCol = XlsWrkBook.Sheets(SheetName).Cells(TmpC + 1, WordY).Value
+            If TmpVCol = "" And TmpVRow = "" And TmpCol = "" And TmpRow = "" Then Exit For
+        Next
+        ' The last processed row is never below 66 + 3 = 69.
+        If TmpC < 66 Then TmpC = 66
+        WordK = TmpC + 3
+66:
+        CTime = Now()
+        Pos = 0
+        Rc = WordK - 5
+        objWordP.WindowState = 1
+        For TmpI = WordB + 5 To WordK Step 1
+            Pos = Pos + 1
+            TmpC = WordCap + "  正在处理" & Pos & "/" & (WordK - WordB + 1) & "   用时:" & Math.Round(DateDiff(DateInterval.Second, CTime, Now()), 1) & "秒"
+            TmpC = Replace(TmpC, "[兼容模式]", "")
+            objWordP.ActiveWindow.Caption = Replace(TmpC, "- Microsoft Word", "", 1, 1)
+
+            WordFind = XlsWrkBook.Sheets(SheetName).Cells(TmpI, WordY).value
+            WordName = XlsWrkBook.Sheets(SheetName).Cells(TmpI, WordY + 1).value
+            If Trim(WordFind) = "" Then
+            Else
+                objWordP.Selection.Find.ClearFormatting()
+                objWordP.Selection.Find.Replacement.ClearFormatting()
+                With objWordP.Selection.Find
+                    .Text = WordFind
+                    .Replacement.Text = WordName
+                    .Forward = True
+                    .Wrap = 1
+                    .Format = False
+                    .MatchCase = False
+                    .MatchWholeWord = False
+                    .MatchByte = True
+                    .MatchWildcards = False
+                    .MatchSoundsLike = False
+                    .MatchAllWordForms = False
+                End With
+                ' Wrap 1 with Replace 2 replaces every match in the document. Unit 6 then moves
+                ' the selection back to the start.
+                objWordP.Selection.Find.Execute(Replace:=2)
+            End If
+            objWordP.Selection.HomeKey(Unit:=6)
+        Next
+        objWordDoc.Save()
+        objWordDoc.Activate()
+        BringWindowToTop(WordWnd)
+        SetForegroundWindow(WordWnd)
+        objWordP.ActiveWindow.Caption = Replace(WordCap, "[兼容模式]", "")
+        objWordP.ActiveWindow.Caption = Replace(WordCap, "- Microsoft Word", "", 1, 1)
+        objWordP.ActiveWindow.Caption = Replace(WordCap, "[兼容模式]", "", 1, 1)
+        objWordP.DisplayAlerts = -1
+        On Error Resume Next
+        objWordDoc.Activate()
+        objWordP.WindowState = 1
+        On Error Resume Next
+        ' Excel is maximised only to measure the screen height, then restored at top-left with
+        ' width 520.
+        XlsApp.WindowState = -4137
+        TmpC = XlsApp.Width
+        TmpD = XlsApp.height
+        XlsApp.WindowState = -4143
+        XlsApp.Left = 0
+        XlsApp.Top = 0
+        XlsApp.Height = TmpD
+        XlsApp.Width = 520
+
+        FileCopy(AppPath + "Dot.bak", Word)
+        On Error Resume Next
+        Kill(AppPath + "Dot.bak")
+        WordApp.visible = 1
+        On Error Resume Next
+        XlsApp.activeworkbook.activesheet.cells(WordA, WordX).select()
+        On Error Resume Next
+        XlsApp.cells(WordA, WordX).select()
+    End Sub
+End Class
