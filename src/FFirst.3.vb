@@ -107,30 +107,30 @@ Partial Public Class FFirst
         End If
         ' A file time more than 60 seconds away from the recorded date enables its download link.
         ' Only the exe and the two workbooks also show LNew.
-        If Math.Abs(DateDiff(DateInterval.Second, FileDateTime(AppPath + AppExeName + ".exe"), LDate1.Text)) > 60 Then
+        If Math.Abs(DateDiff(DateInterval.Second, FileDateTime(AppPath + AppExeName + ".exe"), CDate(LDate1.Text))) > 60 Then
             LDown1.Enabled = True
             LDown1.Text = "下载替换"
             LNew.Visible = True
         End If
-        If Math.Abs(DateDiff(DateInterval.Second, FileDateTime(AppPath + "_案情录入.xlt"), LDate2.Text)) > 60 Then
+        If Math.Abs(DateDiff(DateInterval.Second, FileDateTime(AppPath + "_案情录入.xlt"), CDate(LDate2.Text))) > 60 Then
             LDown2.Enabled = True
             LDown2.Text = "下载替换"
             LNew.Visible = True
         End If
-        If Math.Abs(DateDiff(DateInterval.Second, FileDateTime(AppPath + "_案情录入.xlsm"), LDate6.Text)) > 60 Then
+        If Math.Abs(DateDiff(DateInterval.Second, FileDateTime(AppPath + "_案情录入.xlsm"), CDate(LDate6.Text))) > 60 Then
             LDown6.Enabled = True
             LDown6.Text = "下载替换"
             LNew.Visible = True
         End If
-        If Math.Abs(DateDiff(DateInterval.Second, FileDateTime(AppPath + "_标准案本.dot"), LDate3.Text)) > 60 Then
+        If Math.Abs(DateDiff(DateInterval.Second, FileDateTime(AppPath + "_标准案本.dot"), CDate(LDate3.Text))) > 60 Then
             LDown3.Enabled = True
             LDown3.Text = "下载替换"
         End If
-        If Math.Abs(DateDiff(DateInterval.Second, FileDateTime(AppPath + "_送交法院.dot"), LDate4.Text)) > 60 Then
+        If Math.Abs(DateDiff(DateInterval.Second, FileDateTime(AppPath + "_送交法院.dot"), CDate(LDate4.Text))) > 60 Then
             LDown4.Enabled = True
             LDown4.Text = "下载替换"
         End If
-        If Math.Abs(DateDiff(DateInterval.Second, FileDateTime(AppPath + "案本软件V2.rar"), LDate5.Text)) > 60 Then
+        If Math.Abs(DateDiff(DateInterval.Second, FileDateTime(AppPath + "案本软件V2.rar"), CDate(LDate5.Text))) > 60 Then
             LDown5.Enabled = True
             LDown5.Text = "下载替换"
         End If

@@ -23,7 +23,7 @@ Partial Public Class FFirst
             Exit Sub
         End If
 Label001:
-        Cmd1 = GetSetting(AppTitle, "Default", "Cmd", "")
+        Cmd1 = GetSetting(AppTitle, "Default", "cmd", "")
         Cmd2 = Split(Cmd1, vbCr)
         SheetName = Cmd2(0)
         ' From here on, errors are skipped silently. A failed read leaves its variable at 0 or

@@ -176,6 +176,10 @@ Partial Public Class FFirst
         MyAutoDown = True
     End Function
 
+    Private Sub MyDownNow()
+        DownOK = MyDown()
+    End Sub
+
     Private Sub LDown1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LDown1.Click
         a = mDownloadFile("http://www.updates.example/down/CaseInfo.txt", Microsoft.VisualBasic.Left(AppPath, 3) & "tmp.tmp")
         If a Then

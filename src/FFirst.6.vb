@@ -118,7 +118,7 @@ Partial Public Class FFirst
         On Error Resume Next
         Rename(AppPath + "_送交法院.dot", AppPath + "_送交法院.bak")
 
-        If Pos Then
+        If a Then
             UrlFile = LDown4.Tag
             LocalFile = AppPath & "_送交法院.dot"
 
@@ -310,7 +310,7 @@ Partial Public Class FFirst
         e.Handled = True
         Beep()
     End Sub
-    Private Sub TPhone_DoubleClick(sender As Object, e As EventArgs)
+    Private Sub TPhone_DoubleClick(sender As Object, e As EventArgs) Handles TPhone.DoubleClick
         TPhone.SelectAll()
     End Sub
     Private Sub TPhone_KeyPress(sender As Object, e As System.Windows.Forms.KeyPressEventArgs)
@@ -347,7 +347,7 @@ Partial Public Class FFirst
 
     End Sub
 
-    Private Sub TName_DoubleClick(sender As Object, e As EventArgs) Handles TName.DoubleClick, TPhone.DoubleClick
+    Private Sub TName_DoubleClick(sender As Object, e As EventArgs) Handles TName.DoubleClick
         TName.SelectAll()
     End Sub
     Private Sub TCompany_DoubleClick(sender As Object, e As EventArgs) Handles TCompany.DoubleClick

@@ -28,7 +28,7 @@ Module 读取服务器文件大小
             Return FileSize
         End If
         '防止获取失败修改为自己服务器
-        Dim request As FtpWebRequest = CType(Net.WebRequest.Create(New Uri("ftp://203.0.113.10/")), System.Net.FtpWebRequest)
+        Dim request As FtpWebRequest = CType(Net.WebRequest.Create(New Uri("ftp://" & System.Configuration.ConfigurationManager.AppSettings("FtpServer") & "/")), System.Net.FtpWebRequest)
         request.UseBinary = True
         request.Credentials = New System.Net.NetworkCredential("ftpuser", "YOUR_FTP_PASSWORD")
         request.Method = "LIST"
