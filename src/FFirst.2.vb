@@ -36,7 +36,6 @@ Partial Public Class FFirst
                 If TmplatePath <> "" Then Kill(TmplatePath & "_案情录入.xlsm")
             End If
         End If
-        Application.Exit()
         End
     End Sub
 

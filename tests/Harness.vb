@@ -1,7 +1,6 @@
 ' Test helpers: a working folder for the program with its settings cleared, the update server's
 ' folder, answers to the program's modal boxes, the trial's command loop driven from another
 ' thread, and the program started as a child process and clicked with xdotool.
-Imports System.Reflection
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 Public Module Harness
@@ -9,13 +8,12 @@ Public Module Harness
     ''' The folder that tests/run serves with stubs/update-server: HTTP root, FTP lists down/.
     ''' </summary>
     Public ReadOnly ServerDown As String = Path.Combine(Environment.GetEnvironmentVariable("UPDATE_SERVER_DIR"), "down")
-    Public ReadOnly BuildDir As String = Path.GetDirectoryName(GetType(FFirst).Assembly.Location)
+    Public ReadOnly BuildDir As String = AppDomain.CurrentDomain.BaseDirectory
     Public ReadOnly Shown As New List(Of String)
-    Private ConfigFile As String
 
     ''' <summary>
-    ''' A new current folder holding the program's six files, a case workbook and its template;
-    ''' the settings cleared and the FTP setting pointed at this machine.
+    ''' A new current folder holding the program's six files, a case workbook and its template,
+    ''' and the settings cleared. The tests' App.config points the FTP setting at this machine.
     ''' </summary>
     Public Function NewWorkFolder() As String
         Dim Folder As String = Path.Combine(Path.GetTempPath(), "cag-" & Guid.NewGuid.ToString("N"))
@@ -28,19 +26,16 @@ Public Module Harness
         File.WriteAllText(Path.Combine(Folder, "案本.dot"), "当事人：{姓名}，金额：{金额}元。{姓名}确认。")
         Environment.CurrentDirectory = Folder
         Environment.SetEnvironmentVariable("Temp", Path.Combine(Folder, "Temp"))
-        For Each Title As String In {"CaseAutoGenerator", Application.ProductName}
-            Try
-                DeleteSetting(Title)
-            Catch
-            End Try
-        Next
-        If ConfigFile Is Nothing Then
-            ConfigFile = Path.Combine(Path.GetTempPath(), "cag-test.config")
-            File.WriteAllText(ConfigFile, File.ReadAllText(Path.Combine(BuildDir, "CaseAutoGenerator.exe.config")).Replace("203.0.113.10", "127.0.0.1"))
-            AppDomain.CurrentDomain.SetData("APP_CONFIG_FILE", ConfigFile)
-        End If
+        Try
+            DeleteSetting("CaseAutoGenerator")
+        Catch
+        End Try
         读取服务器文件大小.SizeStr = ""
         Shown.Clear()
+        Directory.CreateDirectory(ServerDown)
+        For Each Served As String In Directory.GetFiles(ServerDown)
+            File.Delete(Served)
+        Next
         Return Folder
     End Function
 
@@ -81,6 +76,13 @@ Public Module Harness
         Ticker.Start()
     End Sub
 
+    ''' <summary>
+    ''' Puts CaseInfo.txt on the update server: the six files' dates, then the disk ids it knows.
+    ''' </summary>
+    Public Sub ServeCaseInfo(ByVal ParamArray Lines() As String)
+        File.WriteAllText(Path.Combine(ServerDown, "CaseInfo.txt"), Join(Lines, vbCrLf), Encoding.GetEncoding("GB2312"))
+    End Sub
+
     Public Function WaitFor(ByVal Condition As Func(Of Boolean), Optional ByVal Seconds As Integer = 30) As Boolean
         Dim Until As Date = Now.AddSeconds(Seconds)
         Do Until Condition()
@@ -92,9 +94,7 @@ Public Module Harness
 
     ''' <summary>
     ''' Clicks 试用 and, while the command loop runs, runs Steps on another thread; then lets the
-    ''' trial run out, which ends the loop. The stand-in's button writes the program's own
-    ''' settings key, as the workbook's macro does, so AppTitle is that key here too (under the
-    ''' test runner Application.ProductName is the runner's).
+    ''' trial run out, which ends the loop.
     ''' </summary>
     Public Sub RunTrial(ByVal Form As FFirst, ByVal Steps As Action)
         Dim Failure As Exception = Nothing
@@ -107,7 +107,6 @@ Public Module Harness
                                                End Try
                                                Form.Invoke(Sub() Form.Timer1.Tag = "0")
                                            End Sub)
-        AppTitle = "CaseAutoGenerator"
         XlsWrkBook = Nothing
         Driver.Start()
         Raise(Form.CmdLogin, "OnClick")
@@ -124,30 +123,40 @@ Public Module Harness
 
     ''' <summary>
     ''' Starts the built program in Folder, as the README's start command does, from a copy of the
-    ''' build (its FTP setting pointed at this machine), and waits for its window.
+    ''' build with its FTP setting pointed at this machine, and waits for its window.
     ''' </summary>
     Public Function StartProgram(ByVal Folder As String) As Process
         For Each Built As String In Directory.GetFiles(BuildDir, "*.dll").Concat({Path.Combine(BuildDir, "CaseAutoGenerator.exe")})
             File.Copy(Built, Path.Combine(Folder, Path.GetFileName(Built)), True)
         Next
-        File.Copy(ConfigFile, Path.Combine(Folder, "CaseAutoGenerator.exe.config"), True)
+        File.WriteAllText(Path.Combine(Folder, "CaseAutoGenerator.exe.config"), File.ReadAllText(Path.Combine(BuildDir, "CaseAutoGenerator.exe.config")).Replace("203.0.113.10", "127.0.0.1"))
         Dim Info As New ProcessStartInfo("mono", "CaseAutoGenerator.exe") With {.WorkingDirectory = Folder, .UseShellExecute = False}
         Info.EnvironmentVariables("MONO_IOMAP") = "all"
         Info.EnvironmentVariables("Temp") = Path.Combine(Folder, "Temp")
         Dim Program As Process = Process.Start(Info)
-        Xdotool("search --sync --name 社会抚养费")
+        Xdotool("search --sync --pid " & Program.Id)
+        Threading.Thread.Sleep(2000)
+        ProgramWindow = Xdotool("getactivewindow").Trim
         Return Program
     End Function
 
-    Public Sub Xdotool(ByVal Arguments As String)
-        Process.Start("xdotool", Arguments).WaitForExit()
-    End Sub
+    ''' <summary>
+    ''' The started program's window, the form's, which the window manager makes active.
+    ''' </summary>
+    Public ProgramWindow As String
+
+    Public Function Xdotool(ByVal Arguments As String) As String
+        Dim Run As Process = Process.Start(New ProcessStartInfo("timeout", "30 xdotool " & Arguments) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Dim Output As String = Run.StandardOutput.ReadToEnd()
+        Run.WaitForExit()
+        Return Output
+    End Function
 
     ''' <summary>
-    ''' Clicks the program's window at X, Y of its client area.
+    ''' Clicks a window of the program at X, Y of its client area.
     ''' </summary>
-    Public Sub ClickProgram(ByVal X As Integer, ByVal Y As Integer)
-        Xdotool("search --sync --name 社会抚养费 windowactivate --sync mousemove --window %1 " & X & " " & Y & " click 1")
+    Public Sub ClickWindow(ByVal Window As String, ByVal X As Integer, ByVal Y As Integer)
+        Xdotool("mousemove --window " & Window & " " & X & " " & Y & " sleep 0.5 click 1")
         Threading.Thread.Sleep(500)
     End Sub
 End Module

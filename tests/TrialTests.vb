@@ -71,4 +71,32 @@ Public Class TrialTests
         Assert.Single(Shown)
         Form.Dispose()
     End Sub
+
+    <Fact>
+    Public Sub ExitCleansUpChecksForUpdatesAndEnds()
+        Dim Folder As String = NewWorkFolder()
+        Dim Dates() As String = {"2024-01-02 03:04:05", "2024-01-03 03:04:05", "2024-01-04 03:04:05", "2024-01-05 03:04:05", "2024-01-06 03:04:05", "2024-01-07 03:04:05"}
+        ServeCaseInfo(Dates.Concat({"00"}).ToArray())
+        Dim Output As String = "\张三案本.doc"
+        File.Delete(Output)
+        Dim Program As Process = StartProgram(Folder)
+        Try
+            ClickWindow(ProgramWindow, 208, 244)
+            Xdotool("search --sync --name xlsm")
+            Threading.Thread.Sleep(1000)
+            Dim Excel As String = Xdotool("getactivewindow").Trim
+            ClickWindow(Excel, 245, 14)
+            Assert.True(WaitFor(Function() File.Exists(Output) And GetSetting("CaseAutoGenerator", "Default", "cmd") = ""))
+            ClickWindow(Excel, 60, 12)
+            Xdotool("key End key --repeat 12 BackSpace type Exit")
+            ClickWindow(Excel, 245, 14)
+            Assert.True(Program.WaitForExit(30000))
+        Finally
+            If Not Program.HasExited Then Program.Kill()
+            File.Delete(Output)
+        End Try
+        Assert.False(File.Exists(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "Microsoft", "Templates", "_案情录入.xlsm")))
+        Assert.False(Directory.Exists(Path.Combine(Folder, "Temp", "DotS")))
+        Assert.Equal(Join(Dates, vbCr) & vbCr, GetSetting("CaseAutoGenerator", "Default", "Update"))
+    End Sub
 End Class
