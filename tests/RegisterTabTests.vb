@@ -41,6 +41,10 @@ Public Class RegisterTabTests
         Assert.Equal("", Form.TCode.Text)
         Assert.True(Form.TName.Enabled)
         Form.TPhone.Text = "13800138000"
+        Answer(DialogResult.No)
+        Raise(Form.CmdGenCode, "OnClick")
+        Assert.Equal("", Form.TCode.Text)
+        Assert.True(Form.CmdGenCode.Enabled)
         Answer(DialogResult.Yes)
         Raise(Form.CmdGenCode, "OnClick")
         Assert.Equal("00@13800138000D5C5C8FD", Form.TCode.Text)
@@ -50,20 +54,6 @@ Public Class RegisterTabTests
         Raise(Form.CmdCopy, "OnClick")
         Assert.Equal("00@13800138000D5C5C8FD", Clipboard.GetText())
         Assert.Equal("已复制", Form.CmdCopy.Text)
-        Form.Dispose()
-    End Sub
-
-    <Fact>
-    Public Sub GenerateCodeAnsweredNoChangesNothing()
-        NewWorkFolder()
-        Dim Form As FFirst = StartForm()
-        Form.TCompany.Text = "某县计生委"
-        Form.TName.Text = "张三"
-        Form.TPhone.Text = "13800138000"
-        Answer(DialogResult.No)
-        Raise(Form.CmdGenCode, "OnClick")
-        Assert.Equal("", Form.TCode.Text)
-        Assert.True(Form.CmdGenCode.Enabled)
         Form.Dispose()
     End Sub
 
