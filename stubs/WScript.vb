@@ -30,9 +30,7 @@ Public Class FileSystemObject
 
     Public Function GetFolder(ByVal FolderPath As String) As ScriptingFolder
         If Not Directory.Exists(FolderPath) Then Throw New DirectoryNotFoundException(FolderPath)
-        ' Mono's path mapping misses the last step of a recursive delete, so the stand-in turns
-        ' Windows' separators into this system's.
-        Return New ScriptingFolder With {.Path = FolderPath.Replace("\"c, System.IO.Path.DirectorySeparatorChar)}
+        Return New ScriptingFolder With {.Path = FolderPath}
     End Function
 End Class
 
