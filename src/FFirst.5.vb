@@ -172,6 +172,7 @@ Partial Public Class FFirst
         Dim DTherad As Thread
         Dim MyDown As ThreadStart = AddressOf MyDownNow
         DTherad = New Thread(MyDown)
+        Pos = 0
         DTherad.Start()
         MyAutoDown = True
     End Function

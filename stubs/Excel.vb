@@ -18,6 +18,7 @@ Public Class ExcelApplication
         Bar.Controls.Add(CmdBox)
         Window.Controls.Add(Grid)
         Window.Controls.Add(Bar)
+        AddHandler Grid.ColumnAdded, Sub(s, e) e.Column.SortMode = DataGridViewColumnSortMode.NotSortable
         AddHandler Grid.CellValueChanged, Sub(s, e) ActiveSheet.Cells(e.RowIndex + 1, e.ColumnIndex + 1).Value = Grid(e.ColumnIndex, e.RowIndex).Value
         AddHandler Window.FormClosed, Sub() End
     End Sub

@@ -7,23 +7,30 @@ Public Class DownloadTests
     End Sub
 
     <Fact>
-    Public Sub LinkFetchesItsFileShowingProgress()
+    Public Sub LinksFetchTheirFilesShowingProgress()
         NewWorkFolder()
-        Dim Served(300000) As Byte
         Dim Bytes As New Random(4)
-        Bytes.NextBytes(Served)
-        File.WriteAllBytes(Path.Combine(ServerDown, "DotC.dot"), Served)
-        StoreDates("CaseAutoGenerator", Old, Old, Old, "2024-02-03 04:05:06", Old, Old)
+        For Each Served As String In {"DotC.dot", "DotNew.xlt", "DotNew.xlsm"}
+            Dim Content(300000) As Byte
+            Bytes.NextBytes(Content)
+            File.WriteAllBytes(Path.Combine(ServerDown, Served), Content)
+        Next
+        StoreDates("CaseAutoGenerator", Old, "2024-02-03 04:05:02", Old, "2024-02-03 04:05:04", Old, "2024-02-03 04:05:06")
         Dim Form As FFirst = StartForm()
         Dim Texts As New List(Of String)
         AddHandler Form.LDown4.TextChanged, Sub() Texts.Add(Form.LDown4.Text)
-        Assert.True(Form.LDown4.Enabled)
-        Raise(Form.LDown4, "OnClick")
+        For Each Link As String() In {({"LDown4", "DotC.dot", "_送交法院.dot", "_送交法院.bak", "4"}),
+                                      ({"LDown2", "DotNew.xlt", "_案情录入.xlt", "_案情录入.bak", "2"}),
+                                      ({"LDown6", "DotNew.xlsm", "_案情录入.xlsm", "_案情录入.bak", "6"})}
+            Dim Label As Control = Form.Controls.Find(Link(0), True)(0)
+            Assert.True(Label.Enabled)
+            Raise(Label, "OnClick")
+            Assert.Equal("已下载", Label.Text)
+            Assert.Equal(File.ReadAllBytes(Path.Combine(ServerDown, Link(1))), File.ReadAllBytes(Link(2)))
+            Assert.Equal(New Date(2024, 2, 3, 4, 5, CInt(Link(4))), FileDateTime(Link(2)))
+            Assert.False(File.Exists(Link(3)))
+        Next
         Assert.Contains("100%", Texts)
-        Assert.Equal("已下载", Form.LDown4.Text)
-        Assert.Equal(Served, File.ReadAllBytes("_送交法院.dot"))
-        Assert.Equal(#2024-02-03 04:05:06#, FileDateTime("_送交法院.dot"))
-        Assert.False(File.Exists("_送交法院.bak"))
         Form.Dispose()
     End Sub
 
