@@ -19,16 +19,14 @@ Public Class DownloadTests
         Dim Form As FFirst = StartForm()
         Dim Texts As New List(Of String)
         AddHandler Form.LDown4.TextChanged, Sub() Texts.Add(Form.LDown4.Text)
-        For Each Link As String() In {({"LDown4", "DotC.dot", "_送交法院.dot", "_送交法院.bak", "4"}),
-                                      ({"LDown2", "DotNew.xlt", "_案情录入.xlt", "_案情录入.bak", "2"}),
-                                      ({"LDown6", "DotNew.xlsm", "_案情录入.xlsm", "_案情录入.bak", "6"})}
+        For Each Link As String() In {({"LDown4", "DotC.dot", "_送交法院.dot"}), ({"LDown2", "DotNew.xlt", "_案情录入.xlt"}), ({"LDown6", "DotNew.xlsm", "_案情录入.xlsm"})}
             Dim Label As Control = Form.Controls.Find(Link(0), True)(0)
             Assert.True(Label.Enabled)
             Raise(Label, "OnClick")
             Assert.Equal("已下载", Label.Text)
             Assert.Equal(File.ReadAllBytes(Path.Combine(ServerDown, Link(1))), File.ReadAllBytes(Link(2)))
-            Assert.Equal(New Date(2024, 2, 3, 4, 5, CInt(Link(4))), FileDateTime(Link(2)))
-            Assert.False(File.Exists(Link(3)))
+            Assert.Equal(New Date(2024, 2, 3, 4, 5, CInt(Right(Link(0), 1))), FileDateTime(Link(2)))
+            Assert.False(File.Exists(Path.ChangeExtension(Link(2), "bak")))
         Next
         Assert.Contains("100%", Texts)
         Form.Dispose()
