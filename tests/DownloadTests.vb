@@ -72,7 +72,7 @@ Public Class DownloadTests
             ClickWindow(ProgramWindow, 70, 14)
             ClickWindow(ProgramWindow, 360, 74)
             Dim Exe As String = Path.Combine(Folder, "CaseAutoGenerator.exe")
-            Assert.True(WaitFor(Function() File.ReadAllText(Exe) = "the new program" And Not File.Exists(Path.Combine(Folder, "CaseAutoGenerator.bak"))))
+            Assert.True(WaitFor(Function() File.Exists(Exe) AndAlso File.ReadAllText(Exe) = "the new program" And Not File.Exists(Path.Combine(Folder, "CaseAutoGenerator.bak"))))
             Assert.True(WaitFor(Function() FileDateTime(Exe) = #2024-01-02 03:04:05#, 5))
         Finally
             Program.Kill()

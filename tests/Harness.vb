@@ -133,11 +133,24 @@ Public Module Harness
         Dim Info As New ProcessStartInfo("mono", "CaseAutoGenerator.exe") With {.WorkingDirectory = Folder, .UseShellExecute = False}
         Info.EnvironmentVariables("MONO_IOMAP") = "all"
         Info.EnvironmentVariables("Temp") = Path.Combine(Folder, "Temp")
-        Dim Program As Process = Process.Start(Info)
-        Xdotool("search --sync --pid " & Program.Id)
-        Threading.Thread.Sleep(2000)
-        ProgramWindow = Xdotool("getactivewindow").Trim
+        Dim Program As Process = Nothing
+        ProgramWindow = NewActiveWindow(Sub() Program = Process.Start(Info))
         Return Program
+    End Function
+
+    ''' <summary>
+    ''' Runs Action and returns the window that it brings up: the first active one that was not
+    ''' shown before, so that no window left by an earlier test is taken for it.
+    ''' </summary>
+    Public Function NewActiveWindow(ByVal Action As Action) As String
+        Dim Before As New List(Of String)(Xdotool("search --onlyvisible --name .").Split(vbLf))
+        Dim Window As String = ""
+        Action()
+        WaitFor(Function()
+                    Window = Xdotool("getactivewindow").Trim
+                    Return Window <> "" And Not Before.Contains(Window)
+                End Function)
+        Return Window
     End Function
 
     ''' <summary>

@@ -81,10 +81,7 @@ Public Class TrialTests
         File.Delete(Output)
         Dim Program As Process = StartProgram(Folder)
         Try
-            ClickWindow(ProgramWindow, 208, 244)
-            Xdotool("search --sync --name xlsm")
-            Threading.Thread.Sleep(1000)
-            Dim Excel As String = Xdotool("getactivewindow").Trim
+            Dim Excel As String = NewActiveWindow(Sub() ClickWindow(ProgramWindow, 208, 244))
             ClickWindow(Excel, 245, 14)
             Assert.True(WaitFor(Function() File.Exists(Output) And GetSetting("CaseAutoGenerator", "Default", "cmd") = ""))
             ClickWindow(Excel, 60, 12)
