@@ -2,10 +2,6 @@
 Public Class DownloadTests
     Private Const Old As String = "2015-05-24 15:48:04"
 
-    Private Sub StoreDates(ByVal Title As String, ByVal ParamArray Dates() As String)
-        SaveSetting(Title, "Default", "Update", Join(Dates, vbCr) & vbCr)
-    End Sub
-
     <Fact>
     Public Sub LinksFetchTheirFilesShowingProgress()
         NewWorkFolder()
@@ -15,7 +11,7 @@ Public Class DownloadTests
             Bytes.NextBytes(Content)
             File.WriteAllBytes(Path.Combine(ServerDown, Served), Content)
         Next
-        StoreDates("CaseAutoGenerator", Old, "2024-02-03 04:05:02", Old, "2024-02-03 04:05:04", Old, "2024-02-03 04:05:06")
+        StoreDates(Old, "2024-02-03 04:05:02", Old, "2024-02-03 04:05:04", Old, "2024-02-03 04:05:06")
         Dim Form As FFirst = StartForm()
         Dim Texts As New List(Of String)
         AddHandler Form.LDown4.TextChanged, Sub() Texts.Add(Form.LDown4.Text)
@@ -36,7 +32,7 @@ Public Class DownloadTests
     Public Sub FileMissingFromTheListingChangesNothing()
         NewWorkFolder()
         File.WriteAllText(Path.Combine(ServerDown, "DotC.dot"), "another file")
-        StoreDates("CaseAutoGenerator", Old, Old, Old, Old, Old, Old)
+        StoreDates(Old, Old, Old, Old, Old, Old)
         Dim Form As FFirst = StartForm()
         Raise(Form.LDown3, "OnClick")
         Assert.True(Form.LDown3.Enabled)
@@ -51,7 +47,7 @@ Public Class DownloadTests
         Dim Program As String = Application.ExecutablePath
         Dim Before As Date = FileDateTime(Program)
         ServeCaseInfo(FormatDateTime(Before), Old, Old, Old, Old, Old)
-        StoreDates("CaseAutoGenerator", Old, Old, Old, Old, Old, Old)
+        StoreDates(Old, Old, Old, Old, Old, Old)
         Dim Form As FFirst = StartForm()
         Assert.True(Form.LDown1.Enabled)
         Raise(Form.LDown1, "OnClick")
@@ -66,7 +62,7 @@ Public Class DownloadTests
         Dim Folder As String = NewWorkFolder()
         ServeCaseInfo("2024-01-02 03:04:05", Old, Old, Old, Old, Old)
         File.WriteAllText(Path.Combine(ServerDown, "CaseAutoGeneratorWin7.rar"), "the new program")
-        StoreDates("CaseAutoGenerator", Old, Old, Old, Old, Old, Old)
+        StoreDates(Old, Old, Old, Old, Old, Old)
         Dim Program As Process = StartProgram(Folder)
         Try
             ClickWindow(ProgramWindow, 70, 14)

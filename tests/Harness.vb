@@ -77,6 +77,13 @@ Public Module Harness
     End Sub
 
     ''' <summary>
+    ''' Stores the six files' dates in the setting Update, as the program keeps them.
+    ''' </summary>
+    Public Sub StoreDates(ByVal ParamArray Dates() As String)
+        SaveSetting("CaseAutoGenerator", "Default", "Update", Join(Dates, vbCr) & vbCr)
+    End Sub
+
+    ''' <summary>
     ''' Puts CaseInfo.txt on the update server: the six files' dates, then the disk ids it knows.
     ''' </summary>
     Public Sub ServeCaseInfo(ByVal ParamArray Lines() As String)

@@ -21,7 +21,7 @@ Public Class RegisterTabTests
     Public Sub StartShowsStoredDatesAndOffersFilesThatDiffer()
         Dim Folder As String = NewWorkFolder()
         Dim Kept As String = FormatDateTime(FileDateTime("_送交法院.dot"))
-        SaveSetting("CaseAutoGenerator", "Default", "Update", "2015-05-24 15:48:04" & vbCr & "2015-05-23 15:38:20" & vbCr & "2015-05-24 14:31:24" & vbCr & Kept & vbCr & "2015-05-21 20:21:38" & vbCr & "2015-05-24 15:50:50" & vbCr)
+        StoreDates("2015-05-24 15:48:04", "2015-05-23 15:38:20", "2015-05-24 14:31:24", Kept, "2015-05-21 20:21:38", "2015-05-24 15:50:50")
         Dim Form As FFirst = StartForm()
         Assert.Equal("2015-05-24 14:31:24", Form.LDate3.Text)
         Assert.True(Form.LDown3.Enabled)
