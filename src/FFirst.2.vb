@@ -17,11 +17,11 @@ Partial Public Class FFirst
             Kill(Strings.Left(AppPath, 3) & "tmp.tmp")
             tmps = Split(tmp & vbCrLf, vbCrLf)
             LDate1.Text = FormatDateTime(tmps(0))
-            LDate2.Text = FormatDateTime(tmps(0))
-            LDate3.Text = FormatDateTime(tmps(0))
-            LDate4.Text = FormatDateTime(tmps(0))
-            LDate5.Text = FormatDateTime(tmps(0))
-            LDate6.Text = FormatDateTime(tmps(0))
+            LDate2.Text = FormatDateTime(tmps(1))
+            LDate3.Text = FormatDateTime(tmps(2))
+            LDate4.Text = FormatDateTime(tmps(3))
+            LDate5.Text = FormatDateTime(tmps(4))
+            LDate6.Text = FormatDateTime(tmps(5))
             SaveSetting(AppTitle, "Default", "Update", tmps(0) & vbCr & tmps(1) & vbCr & tmps(2) & vbCr & tmps(3) & vbCr & tmps(4) & vbCr & tmps(5) & vbCr)
 
             If (InStr(tmp, Hard1) = 0 And Hard1 <> "") Or (InStr(tmp, Hard2) = 0 And Hard2 <> "") Then

@@ -293,6 +293,7 @@ Partial Public Class FFirst
         ' afterwards.
         tempKey.SetValue("Level", 1L, Microsoft.Win32.RegistryValueKind.DWord)
         tempKey.SetValue("VBAWarnings", 1L, Microsoft.Win32.RegistryValueKind.DWord)
+        tempKey.Close()
         On Error Resume Next
         InitAndOpen()
         ' Runs even if InitAndOpen raised an error, so the values are set back to 2.
@@ -306,6 +307,7 @@ Partial Public Class FFirst
         End If
         tempKey.SetValue("Level", 2L, Microsoft.Win32.RegistryValueKind.DWord)
         tempKey.SetValue("VBAWarnings", 2L, Microsoft.Win32.RegistryValueKind.DWord)
+        tempKey.Close()
         ' Tag was cleared before InitAndOpen. MyDo2 runs only if the Tag is still empty, and the
         ' timer only starts when the program is not registered.
         If CmdLogin.Tag = "" Then

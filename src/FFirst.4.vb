@@ -10,7 +10,7 @@ Partial Public Class FFirst
         Dim Cmd2() As String
         Dim WordX, WordY, WordA, WordB, WordJ, WordK As Long
         Dim CTime, TmpC, TmpD, TmpCol, TmpRow, TmpVRow, TmpVCol, TmpShell, WordApp As Object
-        Dim TmpI As Integer
+        Dim TmpI, Tries As Integer
 
         CTime = Now()
         FilePath = AppPath
@@ -44,8 +44,14 @@ Label001:
         XlsWrkBook.Sheets(SheetName).Range("A1").Select()
 
         ' A zero bound means the range could not be read. Enter and Tab are sent to Excel, and the
-        ' read is retried until all four bounds are non-zero.
+        ' read is retried until all four bounds are non-zero; after five tries the sheet is taken
+        ' as missing and nothing is generated.
         If (WordB * WordK * WordY * WordJ) = 0 Then
+            Tries = Tries + 1
+            If Tries > 5 Then
+                Beep()
+                Exit Sub
+            End If
             BringWindowToTop(XLSWnd)
             SetForegroundWindow(XLSWnd)
             TmpShell = CreateObject("Wscript.Shell")
@@ -129,7 +135,7 @@ Label001:
         On Error Resume Next
         objWordP.ActiveWindow.Height = Screen.PrimaryScreen.Bounds.Height
         GetPidAndKillIt("", WordPID, False, "", False, True, True)
-        If InStr(WordPIDs, CStr(WordPID)) = 0 Then WordPIDs = WordPIDs + CStr(WordPID) + Chr(0)
+        If InStr(Chr(0) & WordPIDs, Chr(0) & CStr(WordPID) & Chr(0)) = 0 Then WordPIDs = WordPIDs + CStr(WordPID) + Chr(0)
         objWordP.Visible = 1
         On Error Resume Next
         On Error Resume Next
@@ -160,7 +166,7 @@ Label001:
         objWordP.WindowState = 1
         For TmpI = WordB + 5 To WordK Step 1
             Pos = Pos + 1
-            TmpC = WordCap + "  正在处理" & Pos & "/" & (WordK - WordB + 1) & "   用时:" & Math.Round(DateDiff(DateInterval.Second, CTime, Now()), 1) & "秒"
+            TmpC = WordCap + "  正在处理" & Pos & "/" & (WordK - WordB - 4) & "   用时:" & Math.Round(DateDiff(DateInterval.Second, CTime, Now()), 1) & "秒"
             TmpC = Replace(TmpC, "[兼容模式]", "")
             objWordP.ActiveWindow.Caption = Replace(TmpC, "- Microsoft Word", "", 1, 1)
 
@@ -194,8 +200,8 @@ Label001:
         BringWindowToTop(WordWnd)
         SetForegroundWindow(WordWnd)
         objWordP.ActiveWindow.Caption = Replace(WordCap, "[兼容模式]", "")
-        objWordP.ActiveWindow.Caption = Replace(WordCap, "- Microsoft Word", "", 1, 1)
-        objWordP.ActiveWindow.Caption = Replace(WordCap, "[兼容模式]", "", 1, 1)
+        objWordP.ActiveWindow.Caption = Replace(objWordP.ActiveWindow.Caption, "- Microsoft Word", "", 1, 1)
+        objWordP.ActiveWindow.Caption = Replace(objWordP.ActiveWindow.Caption, "[兼容模式]", "", 1, 1)
         objWordP.DisplayAlerts = -1
         On Error Resume Next
         objWordDoc.Activate()

@@ -87,7 +87,7 @@ Partial Public Class FFirst
             End If
 
             On Error Resume Next
-            t = GetSetting(AppTitle, "Default", "cmd")
+            If t <> "" Then t = GetSetting(AppTitle, "Default", "cmd")
             If t = "Open" Then
                 Cdg.InitialDirectory = AppPath
                 Cdg.Filter = "Word模板文档|*.dot;*.dotx;*.doc;*.docx"
@@ -173,12 +173,14 @@ Partial Public Class FFirst
         Dim MyDown As ThreadStart = AddressOf MyDownNow
         DTherad = New Thread(MyDown)
         Pos = 0
+        Interlocked.Increment(DownRuns)
         DTherad.Start()
         MyAutoDown = True
     End Function
 
     Private Sub MyDownNow()
         DownOK = MyDown()
+        Interlocked.Decrement(DownRuns)
     End Sub
 
     Private Sub LDown1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LDown1.Click
@@ -218,6 +220,7 @@ Partial Public Class FFirst
             MyAutoDown()
             D1 = True
             Do
+                DownRunning = DownRuns > 0
                 Pos = Math.Round((100 * FileLen(Application.ExecutablePath)) / a, 2)
                 LDown1.Text = Pos & "%"
 
@@ -264,7 +267,7 @@ Partial Public Class FFirst
                     End If
                 End If
                 Application.DoEvents()
-            Loop While Pos < 100
+            Loop While Pos < 100 And DownRunning
             D1 = False
         Else
             a = mDownloadFile(LDown1.Tag, Application.ExecutablePath)
@@ -305,6 +308,7 @@ Partial Public Class FFirst
             MyAutoDown()
             D2 = True
             Do
+                DownRunning = DownRuns > 0
                 Pos = Math.Round((100 * FileLen(AppPath & "_案情录入.xlt")) / a, 2)
                 LDown2.Text = Pos & "%"
                 If D1 Then
@@ -351,7 +355,7 @@ Partial Public Class FFirst
                     End If
                 End If
                 Application.DoEvents()
-            Loop While Pos < 100
+            Loop While Pos < 100 And DownRunning
             D2 = False
         Else
             a = mDownloadFile(LDown2.Tag, AppPath & "_案情录入.xlt")

@@ -30,6 +30,7 @@ Partial Public Class FFirst
             MyAutoDown()
             D3 = True
             Do
+                DownRunning = DownRuns > 0
                 Pos = Math.Round(100 * FileLen(AppPath & "_标准案本.dot") / a, 2)
                 LDown3.Text = Pos & "%"
 
@@ -80,7 +81,7 @@ Partial Public Class FFirst
                 End If
 
                 Application.DoEvents()
-            Loop While Pos < 100
+            Loop While Pos < 100 And DownRunning
 
             D3 = False
         Else
@@ -128,6 +129,7 @@ Partial Public Class FFirst
             MyAutoDown()
             D4 = True
             Do
+                DownRunning = DownRuns > 0
                 Pos = Math.Round(100 * FileLen(AppPath & "_送交法院.dot") / a, 2)
                 LDown4.Text = Pos & "%"
 
@@ -179,7 +181,7 @@ Partial Public Class FFirst
                 End If
 
                 System.Windows.Forms.Application.DoEvents()
-            Loop While Pos < 100
+            Loop While Pos < 100 And DownRunning
 
             D4 = False
         Else
@@ -227,6 +229,7 @@ Partial Public Class FFirst
 
 11:
             Do
+                DownRunning = DownRuns > 0
                 Pos = Math.Round((100 * FileLen(AppPath & "案本软件V2.rar")) / a, 2)
                 LDown5.Text = Pos & "%"
 
@@ -277,7 +280,7 @@ Partial Public Class FFirst
                 End If
 
                 System.Windows.Forms.Application.DoEvents()
-            Loop While Pos < 100
+            Loop While Pos < 100 And DownRunning
 
             D5 = False
         Else
@@ -389,6 +392,7 @@ Partial Public Class FFirst
             D6 = True
             MyAutoDown()
             Do
+                DownRunning = DownRuns > 0
                 Pos = Math.Round((100 * FileLen(AppPath & "_案情录入.xlsm")) / a, 2)
                 LDown6.Text = Pos & "%"
 
@@ -438,7 +442,7 @@ Partial Public Class FFirst
                 End If
 
                 Application.DoEvents()
-            Loop While Pos < 100
+            Loop While Pos < 100 And DownRunning
             D6 = False
         Else
             a = mDownloadFile(LDown6.Tag, AppPath & "_案情录入.xlsm")

@@ -58,6 +58,12 @@ Partial Public Class FFirst
     ''' In VB.NET one As clause types every name in the list, so all six are Boolean.
     ''' </summary>
     Dim D1, D2, D3, D4, D5, D6 As Boolean
+    ''' <summary>
+    ''' The download threads still running, and whether one was as a progress loop's pass began:
+    ''' the loop also ends after a pass that began with none left.
+    ''' </summary>
+    Dim DownRuns As Integer
+    Dim DownRunning As Boolean
     Dim Pos2 As Double
     Dim T1, T2, T3, T4, T5, T6 As Double
     ''' <summary>

@@ -13,8 +13,8 @@ Module 读取服务器文件大小
         '防止重复获取
         If SizeStr <> "" Then
             ' After the first fetch, every lookup uses the cached listing and never reconnects.
-            ' The search ignores case.
-            Pos = InStr(SizeStr.ToLower, File.ToLower)
+            ' The search ignores case and takes the name whole, as it ends its listing line.
+            Pos = InStr(SizeStr.ToLower, " " & File.ToLower & vbLf)
             If Pos = 0 Then
                 Return 0
             End If
@@ -44,16 +44,20 @@ Module 读取服务器文件大小
         size = response.GetResponseStream().Read(stream, 0, stream.Length)
 
         Dim m_DirectoryListString As String = String.Empty
+        ' The decoder keeps a character whose bytes are split between two reads.
+        Dim Decoder As Decoder = Encoding.UTF8.GetDecoder()
+        Dim Chars(stream.Length + 3) As Char
         While size > 0
-            m_DirectoryListString += Encoding.UTF8.GetString(stream, 0, size)
+            m_DirectoryListString += New String(Chars, 0, Decoder.GetChars(stream, 0, size, Chars, 0))
             size = response.GetResponseStream().Read(stream, 0, stream.Length)
         End While
         response.Close()
 
-        ' Caches the listing for all later calls.
+        ' Caches the listing for all later calls, each line ending in vbLf.
+        m_DirectoryListString = Replace(m_DirectoryListString, vbCr, "")
         SizeStr = m_DirectoryListString
-        If m_DirectoryListString.LastIndexOf(File) > 0 Then
-            Pos = InStr(m_DirectoryListString.ToLower, File.ToLower)
+        If InStr(m_DirectoryListString.ToLower, " " & File.ToLower & vbLf) > 0 Then
+            Pos = InStr(m_DirectoryListString.ToLower, " " & File.ToLower & vbLf)
             m_DirectoryListString = Left(m_DirectoryListString, Pos - 1)
             Pos = InStrRev(m_DirectoryListString.ToLower, "ftp")
             m_DirectoryListString = Mid(m_DirectoryListString, Pos + 4)

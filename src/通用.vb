@@ -38,7 +38,8 @@ Module 通用
 
     ''' <summary>
     ''' Fetches Url into LocalPath, writing each block as it arrives so that FileLen shows the
-    ''' progress. True when the whole file came.
+    ''' progress. True when the whole file came; else no file is left at LocalPath, so that a
+    ''' caller that looks for the file finds none.
     ''' </summary>
     Public Function mDownloadFile(ByVal Url As String, ByVal LocalPath As String) As Boolean
         Try
@@ -52,11 +53,15 @@ Module 通用
                     Target.Flush()
                     Count = Source.Read(Buffer, 0, Buffer.Length)
                 Loop
-                Return Response.ContentLength < 0 Or Target.Length = Response.ContentLength
+                If Response.ContentLength < 0 Or Target.Length = Response.ContentLength Then Return True
             End Using
         Catch
-            Return False
         End Try
+        Try
+            File.Delete(LocalPath)
+        Catch
+        End Try
+        Return False
     End Function
 
     Public Sub ModFileModDate(ByVal Path As String, ByVal DateText As String)

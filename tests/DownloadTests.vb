@@ -11,6 +11,8 @@ Public Class DownloadTests
             Bytes.NextBytes(Content)
             File.WriteAllBytes(Path.Combine(ServerDown, Served), Content)
         Next
+        ' Listed before DotC.dot, with a name that holds it: its size is not DotC.dot's.
+        File.WriteAllBytes(Path.Combine(ServerDown, "BakDotC.dot"), New Byte(400000) {})
         StoreDates(Old, "2024-02-03 04:05:02", Old, "2024-02-03 04:05:04", Old, "2024-02-03 04:05:06")
         Dim Form As FFirst = StartForm()
         Dim Texts As New List(Of String)
@@ -25,11 +27,12 @@ Public Class DownloadTests
             Assert.False(File.Exists(Path.ChangeExtension(Link(2), "bak")))
         Next
         Assert.Contains("100%", Texts)
+        Assert.Equal(300001L, 读取服务器文件大小.GetUrlFilezise("DotC.dot"))
         Form.Dispose()
     End Sub
 
     <Fact>
-    Public Sub FileMissingFromTheListingChangesNothing()
+    Public Sub FileMissingFromTheListingOrTheServerChangesNothing()
         NewWorkFolder()
         File.WriteAllText(Path.Combine(ServerDown, "DotC.dot"), "another file")
         StoreDates(Old, Old, Old, Old, Old, Old)
@@ -38,6 +41,16 @@ Public Class DownloadTests
         Assert.True(Form.LDown3.Enabled)
         Assert.Equal("下载替换", Form.LDown3.Text)
         Assert.Equal("old _标准案本.dot", File.ReadAllText("_标准案本.dot"))
+        ' Listed (the listing is kept from the first look) but gone from the server: the fetch
+        ' fails, and the link ends with the old file. A link that waited for the listed size would
+        ' get it from the watchdog, and fail rather than hang.
+        File.Delete(Path.Combine(ServerDown, "DotC.dot"))
+        Using Watchdog As New Threading.Timer(Sub() File.WriteAllText("_送交法院.dot", "another file"), Nothing, 20000, -1)
+            Raise(Form.LDown4, "OnClick")
+        End Using
+        Assert.True(Form.LDown4.Enabled)
+        Assert.Equal("下载替换", Form.LDown4.Text)
+        Assert.Equal("old _送交法院.dot", File.ReadAllText("_送交法院.dot"))
         Form.Dispose()
     End Sub
 

@@ -38,6 +38,12 @@ Public Class TrialTests
                                        End Sub)
                            Form.Invoke(Sub() XlsApp.ActiveSheet.cmddo.PerformClick())
                            Assert.True(WaitFor(Function() File.Exists(Second) AndAlso GetSetting("CaseAutoGenerator", "Default", "cmd") = ""))
+                           ' A sheet that the workbook lacks: the command ends. Were it to wait for the
+                           ' sheet, one that exists frees it, so that the test fails rather than hangs.
+                           SaveSetting("CaseAutoGenerator", "Default", "cmd", "无此表")
+                           Dim Ended As Boolean = WaitFor(Function() GetSetting("CaseAutoGenerator", "Default", "cmd") = "", 20)
+                           If Not Ended Then SaveSetting("CaseAutoGenerator", "Default", "cmd", "案件一")
+                           Assert.True(Ended)
                            SaveSetting("CaseAutoGenerator", "Default", "cmd", "CloseDoc")
                            Assert.True(WaitFor(Function() OnForm(Form, Function() objWordP.ActiveDocument Is Nothing)))
                        End Sub)
