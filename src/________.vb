@@ -155,12 +155,12 @@ Module 获取硬盘物理编号
     End Structure
 
     Public Structure OSVERSIONINFO
-        Dim dwOSVersionInfoSize As Long
-        Dim dwMajorVersion As Long
-        Dim dwMinorVersion As Long
-        Dim dwBuildNumber As Long
-        Dim dwPlatformId As Long
-        Dim szCSDVersion As String
+        Dim dwOSVersionInfoSize As Integer
+        Dim dwMajorVersion As Integer
+        Dim dwMinorVersion As Integer
+        Dim dwBuildNumber As Integer
+        Dim dwPlatformId As Integer
+        <MarshalAs(UnmanagedType.ByValTStr, SizeConst:=128)> Dim szCSDVersion As String
     End Structure
 
     Private Structure GETVERSIONOUTPARAMS
@@ -173,26 +173,27 @@ Module 获取硬盘物理编号
     End Structure
 
     Private Declare Function CopyMemory Lib "kernel32" Alias "RtlMoveMemory" (ByVal dest As ValueType, ByVal src As ValueType, ByVal cB As Long) As Long
-    Public Declare Function GetVersionEx Lib "kernel32" Alias "GetVersionExA" (ByVal lpVersionInformation As OSVERSIONINFO) As Long
-    Private Declare Function CreateFile Lib "kernel32" Alias "CreateFileA" (ByVal lpFileName As String, ByVal dwDesiredAccess As Long, ByVal dwShareMode As Long, ByVal lpSecurityAttributes As Long, ByVal dwCreationDisposition As Long, ByVal dwFlagsAndAttributes As Long, ByVal hTemplateFile As Long) As Long
+    Public Declare Function GetVersionEx Lib "kernel32" Alias "GetVersionExA" (ByRef lpVersionInformation As OSVERSIONINFO) As Integer
+    Private Declare Function CreateFile Lib "kernel32" Alias "CreateFileA" (ByVal lpFileName As String, ByVal dwDesiredAccess As Integer, ByVal dwShareMode As Integer, ByVal lpSecurityAttributes As IntPtr, ByVal dwCreationDisposition As Integer, ByVal dwFlagsAndAttributes As Integer, ByVal hTemplateFile As IntPtr) As IntPtr
     Public Declare Function DeviceIoControl Lib "kernel32" (ByVal hDevice As Long, ByVal dwIoControlCode As Long, ByVal lpInBuffer As ValueType, ByVal nInBufferSize As Long, ByVal lpOutBuffer As ValueType, ByVal nOutBufferSize As Long, ByVal lpBytesReturned As Long, ByVal lpOverlapped As Long) As Long
     Public Declare Function GetVolumeInformation Lib "kernel32" Alias "GetVolumeInformationA" ( _
         ByVal lpRootPathName As String, _
         ByVal lpVolumeNameBuffer As String, _
-        ByVal nVolumeNameSize As Long, _
-        ByVal lpVolumeSerialNumber As Long, _
-        ByVal lpMaximumComponentLength As Long, _
-        ByVal lpFileSystemFlags As Long, _
+        ByVal nVolumeNameSize As Integer, _
+        ByRef lpVolumeSerialNumber As Integer, _
+        ByRef lpMaximumComponentLength As Integer, _
+        ByRef lpFileSystemFlags As Integer, _
         ByVal lpFileSystemNameBuffer As String, _
-        ByVal nFileSystemNameSize As Long) As Long
+        ByVal nFileSystemNameSize As Integer) As Integer
     ''' <summary>
     ''' Returns the volume serial of the given drive letter as "XXXX-XXXX", or an empty string when
     ''' no serial is read. A ":\" is appended, so only the letter is passed.
     ''' </summary>
     Public Function GetDiskVolume(Optional ByVal strDiskName As Object = "C") As String
-        Dim lpVolumeSerialNumber, lpMaximumComponentLength, lpFileSystemFlags As Long
-        Dim strVolumeNameBuffer As String = ""
-        Dim strFileSystemNameBuffer As String = ""
+        Dim lpVolumeSerialNumber, lpMaximumComponentLength, lpFileSystemFlags As Integer
+        ' Each buffer holds the 256 characters that the call is told it may write.
+        Dim strVolumeNameBuffer As String = Space(256)
+        Dim strFileSystemNameBuffer As String = Space(256)
         Dim I As Long = 0
         Dim strZero As String = ""
         Dim strVSN As String
@@ -244,7 +245,7 @@ Module 获取硬盘物理编号
         Dim osvi As OSVERSIONINFO
         Dim hSMART As Long = -1
         osvi = New OSVERSIONINFO
-        osvi.dwOSVersionInfoSize = Len(osvi)
+        osvi.dwOSVersionInfoSize = Marshal.SizeOf(osvi)
         On Error Resume Next
         GetVersionEx(osvi)
         ' If the first call raises an error, it is retried once with a different structure size
@@ -357,7 +358,7 @@ Module 获取硬盘物理编号
             DeviceIoControl(hSMARTIOCTL, DFP_GET_VERSION, 0, 0, GetVersionParams, LenC(GetVersionParams.ToString), lpcbBytesReturned, 0)
             ' Dividing by 2^nDrive and masking with &H10 tests bit nDrive+4 of the device map,
             ' which marks an ATAPI device. SMART is enabled only for non-ATAPI drives.
-            If Not ((GetVersionParams.bIDEDeviceMap \ (2 ^ nDrive)) And EVENT_COUNT_ATTRIBUTE) Then
+            If ((GetVersionParams.bIDEDeviceMap \ (2 ^ nDrive)) And EVENT_COUNT_ATTRIBUTE) = 0 Then
                 If DoEnableSMART(hSMARTIOCTL, SCIP, SCOP, nDrive, lpcbBytesReturned) Then
                     bDfpDriveMap = bDfpDriveMap Or (2 ^ nDrive)
                 End If
