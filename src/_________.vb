@@ -56,8 +56,8 @@ Module 读取服务器文件大小
         ' Caches the listing for all later calls, each line ending in vbLf.
         m_DirectoryListString = Replace(m_DirectoryListString, vbCr, "")
         SizeStr = m_DirectoryListString
-        If InStr(m_DirectoryListString.ToLower, " " & File.ToLower & vbLf) > 0 Then
-            Pos = InStr(m_DirectoryListString.ToLower, " " & File.ToLower & vbLf)
+        Pos = InStr(m_DirectoryListString.ToLower, " " & File.ToLower & vbLf)
+        If Pos > 0 Then
             m_DirectoryListString = Left(m_DirectoryListString, Pos - 1)
             Pos = InStrRev(m_DirectoryListString.ToLower, "ftp")
             m_DirectoryListString = Mid(m_DirectoryListString, Pos + 4)
