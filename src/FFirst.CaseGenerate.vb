@@ -6,14 +6,13 @@ Partial Public Class FFirst
     ''' find/replace pair, then saves and arranges the Word and Excel windows.
     ''' </summary>
     Private Sub CaseGenerate()
-        Dim Word, WordFind, Cmd1, FilePath, PDFName, WordName As String
+        Dim TemplateFile, FindText, Cmd1, DocName, ReplaceText As String
         Dim Cmd2() As String
-        Dim WordX, WordY, WordA, WordB, WordJ, WordK As Long
-        Dim CTime, TmpC, TmpD, TmpCol, TmpRow, TmpVRow, TmpVCol, TmpShell, WordApp As Object
+        Dim SelRow, SelColumn, FirstRow, FirstColumn, LastRow, LastColumn As Long
+        Dim CTime, TmpC, TmpD, Below1, Below2, Below3, Below4, TmpShell, WordApp As Object
         Dim TmpI, Tries As Integer
 
         CTime = Now()
-        FilePath = AppPath
         ' Without the Excel automation object nothing can be read, so the process is killed and
         ' the whole application ends.
         If XlsApp Is Nothing Then
@@ -22,7 +21,7 @@ Partial Public Class FFirst
             End
             Exit Sub
         End If
-Label001:
+ReadUsedRange:
         Cmd1 = GetSetting(AppTitle, "Default", "cmd", "")
         Cmd2 = Split(Cmd1, vbCr)
         SheetName = Cmd2(0)
@@ -30,23 +29,23 @@ Label001:
         ' Nothing, which the later checks rely on.
         On Error Resume Next
         ' The current cell is kept so it can be selected again at the end.
-        WordA = XlsApp.selection.row
+        SelRow = XlsApp.selection.row
         On Error Resume Next
-        WordX = XlsApp.selection.column
+        SelColumn = XlsApp.selection.column
         On Error Resume Next
         XlsWrkBook.Sheets(SheetName).UsedRange.Select()
-        WordB = XlsWrkBook.Sheets(SheetName).UsedRange.Row
-        WordY = XlsWrkBook.Sheets(SheetName).UsedRange.Column
+        FirstRow = XlsWrkBook.Sheets(SheetName).UsedRange.Row
+        FirstColumn = XlsWrkBook.Sheets(SheetName).UsedRange.Column
         ' Last used row is the first row plus the count minus 1. For example, a range starting at
         ' row 2 with 10 rows gives 11.
-        WordK = (WordB + XlsWrkBook.Sheets(SheetName).UsedRange.RowS.Count - 1)
-        WordJ = (WordY + XlsWrkBook.Sheets(SheetName).UsedRange.Columns.Count - 1)
+        LastRow = (FirstRow + XlsWrkBook.Sheets(SheetName).UsedRange.Rows.Count - 1)
+        LastColumn = (FirstColumn + XlsWrkBook.Sheets(SheetName).UsedRange.Columns.Count - 1)
         XlsWrkBook.Sheets(SheetName).Range("A1").Select()
 
         ' A zero bound means the range could not be read. Enter and Tab are sent to Excel, and the
         ' read is retried until all four bounds are non-zero; after five tries the sheet is taken
         ' as missing and nothing is generated.
-        If (WordB * WordK * WordY * WordJ) = 0 Then
+        If (FirstRow * LastRow * FirstColumn * LastColumn) = 0 Then
             Tries = Tries + 1
             If Tries > 5 Then
                 Beep()
@@ -58,20 +57,19 @@ Label001:
             TmpShell.SendKeys("{ENTER}")
             TmpShell.Sleep(200)
             TmpShell.SendKeys("{TAB}")
-            GoTo Label001
+            GoTo ReadUsedRange
         End If
         ' The template name is in the range's fourth row and the output name in its fifth, both in
         ' the second column.
-        Word = AppPath & XlsWrkBook.Sheets(SheetName).Cells(WordB + 3, WordY + 1).value & ".dot"
-        SetAttr(Word, vbNormal)
-        PDFName = XlsWrkBook.Sheets(SheetName).Cells(WordB + 4, WordY + 1).value & ".doc"
+        TemplateFile = AppPath & XlsWrkBook.Sheets(SheetName).Cells(FirstRow + 3, FirstColumn + 1).value & ".dot"
+        SetAttr(TemplateFile, vbNormal)
+        DocName = XlsWrkBook.Sheets(SheetName).Cells(FirstRow + 4, FirstColumn + 1).value & ".doc"
         On Error Resume Next
-        Kill(AppPath + "\" + PDFName)
+        Kill(AppPath + "\" + DocName)
         ' Errors 70, 75 and 55 mean the old output file is locked or still open.
         If Err.Number = 70 Or Err.Number = 75 Or Err.Number = 55 Then
             XlsApp.Visible = 0
             Rc = MsgBox("请关闭输出文件后再行生成本案！" + vbCrLf + "是——强制关闭后台运行的Word程序，并继续执行" + vbCrLf + "否——强制关闭后台运行的Word程序", vbYesNoCancel Or vbCritical, "消息")
-6:
             ' Yes and No both close the Word document, but only Yes goes on.
             If Rc <> vbCancel Then
                 GetCursorPos(CurPos)
@@ -84,7 +82,6 @@ Label001:
                 Exit Sub
             End If
         End If
-88:
         XlsApp.Visible = 1
         On Error Resume Next
         WordApp = GetObject(, "Word.Application")
@@ -94,7 +91,6 @@ Label001:
         objWordP = Nothing
         objWordDoc = Nothing
         On Error Resume Next
-        On Error Resume Next
         If objWordP Is Nothing Then
             objWordP = CreateObject("Word.Application")
         End If
@@ -103,29 +99,27 @@ Label001:
             XlsApp.activesheet.cmddo.visible = 0
             Exit Sub
         End If
-99:
         On Error Resume Next
         objWordP.DisplayAlerts = 0
-        FileCopy(Word, AppPath + "Dot.bak")
+        FileCopy(TemplateFile, AppPath + "Dot.bak")
         objWordP.visible = 1
         On Error Resume Next
         Kill(objWordP.startuppath & "\Powerword.dot")
         WordVer = objWordP.version
-77:
         ' The counter prefix gives each run its own file name. With WordI = 3 and "A.dot", the
         ' copy is WordDir & "3A.dot".
-        Pos = InStrRev(Word, "\")
-        TmpC = Mid(Word, Pos + 1)
-        FileCopy(Word, WordDir + CStr(WordI) & TmpC)
-        Word = WordDir + CStr(WordI) & TmpC
+        Pos = InStrRev(TemplateFile, "\")
+        TmpC = Mid(TemplateFile, Pos + 1)
+        FileCopy(TemplateFile, WordDir + CStr(WordI) & TmpC)
+        TemplateFile = WordDir + CStr(WordI) & TmpC
         WordI = WordI + 1
         On Error Resume Next
-        objWordDoc = objWordP.Documents.Open(Word)
-        If objWordDoc Is Nothing Then objWordDoc = objWordP.Documents.Open(AppPath + Word)
+        objWordDoc = objWordP.Documents.Open(TemplateFile)
+        If objWordDoc Is Nothing Then objWordDoc = objWordP.Documents.Open(AppPath + TemplateFile)
         objWordP.visible = 1
         On Error Resume Next
         ' After SaveAs the open document is the output file, so the Save at the end writes there.
-        objWordDoc.SaveAs(AppPath + "\" + PDFName)
+        objWordDoc.SaveAs(AppPath + "\" + DocName)
         On Error Resume Next
         objWordP.ActiveWindow.Left = 0
         On Error Resume Next
@@ -135,9 +129,8 @@ Label001:
         On Error Resume Next
         objWordP.ActiveWindow.Height = Screen.PrimaryScreen.Bounds.Height
         GetPidAndKillIt("", WordPID, False, "", False, True, True)
-        If InStr(Chr(0) & WordPIDs, Chr(0) & CStr(WordPID) & Chr(0)) = 0 Then WordPIDs = WordPIDs + CStr(WordPID) + Chr(0)
+        If InStr(vbNullChar & WordPIDs, vbNullChar & CStr(WordPID) & vbNullChar) = 0 Then WordPIDs = WordPIDs + CStr(WordPID) + vbNullChar
         objWordP.Visible = 1
-        On Error Resume Next
         On Error Resume Next
         objWordDoc.ActiveWindow.Activate()
         TmpC = FindWindow(vbNullString, objWordDoc.name & " - Microsoft Word")
@@ -149,36 +142,35 @@ Label001:
         BringWindowToTop(WordWnd)
         On Error Resume Next
         ' Stops at the first row where the next four cells down in the find column are all empty.
-        For TmpC = WordB + 5 To WordK Step 1
-            TmpVRow = XlsWrkBook.Sheets(SheetName).Cells(TmpC + 4, WordY).Value
-            TmpRow = XlsWrkBook.Sheets(SheetName).Cells(TmpC + 3, WordY).Value
-            TmpCol = XlsWrkBook.Sheets(SheetName).Cells(TmpC + 2, WordY).Value
-            TmpVCol = XlsWrkBook.Sheets(SheetName).Cells(TmpC + 1, WordY).Value
-            If TmpVCol = "" And TmpVRow = "" And TmpCol = "" And TmpRow = "" Then Exit For
+        For TmpC = FirstRow + 5 To LastRow Step 1
+            Below4 = XlsWrkBook.Sheets(SheetName).Cells(TmpC + 4, FirstColumn).Value
+            Below3 = XlsWrkBook.Sheets(SheetName).Cells(TmpC + 3, FirstColumn).Value
+            Below2 = XlsWrkBook.Sheets(SheetName).Cells(TmpC + 2, FirstColumn).Value
+            Below1 = XlsWrkBook.Sheets(SheetName).Cells(TmpC + 1, FirstColumn).Value
+            If Below1 = "" And Below4 = "" And Below2 = "" And Below3 = "" Then Exit For
         Next
         ' The last processed row is never below 66 + 3 = 69.
         If TmpC < 66 Then TmpC = 66
-        WordK = TmpC + 3
-66:
+        LastRow = TmpC + 3
         CTime = Now()
         Pos = 0
-        Rc = WordK - 5
+        Rc = LastRow - 5
         objWordP.WindowState = 1
-        For TmpI = WordB + 5 To WordK Step 1
+        For TmpI = FirstRow + 5 To LastRow Step 1
             Pos = Pos + 1
-            TmpC = WordCap + "  正在处理" & Pos & "/" & (WordK - WordB - 4) & "   用时:" & Math.Round(DateDiff(DateInterval.Second, CTime, Now()), 1) & "秒"
+            TmpC = WordCap + "  正在处理" & Pos & "/" & (LastRow - FirstRow - 4) & "   用时:" & Math.Round(DateDiff(DateInterval.Second, CTime, Now()), 1) & "秒"
             TmpC = Replace(TmpC, "[兼容模式]", "")
             objWordP.ActiveWindow.Caption = Replace(TmpC, "- Microsoft Word", "", 1, 1)
 
-            WordFind = XlsWrkBook.Sheets(SheetName).Cells(TmpI, WordY).value
-            WordName = XlsWrkBook.Sheets(SheetName).Cells(TmpI, WordY + 1).value
-            If Trim(WordFind) = "" Then
+            FindText = XlsWrkBook.Sheets(SheetName).Cells(TmpI, FirstColumn).value
+            ReplaceText = XlsWrkBook.Sheets(SheetName).Cells(TmpI, FirstColumn + 1).value
+            If Trim(FindText) = "" Then
             Else
                 objWordP.Selection.Find.ClearFormatting()
                 objWordP.Selection.Find.Replacement.ClearFormatting()
                 With objWordP.Selection.Find
-                    .Text = WordFind
-                    .Replacement.Text = WordName
+                    .Text = FindText
+                    .Replacement.Text = ReplaceText
                     .Forward = True
                     .Wrap = 1
                     .Format = False
@@ -218,13 +210,13 @@ Label001:
         XlsApp.Height = TmpD
         XlsApp.Width = 520
 
-        FileCopy(AppPath + "Dot.bak", Word)
+        FileCopy(AppPath + "Dot.bak", TemplateFile)
         On Error Resume Next
         Kill(AppPath + "Dot.bak")
         WordApp.visible = 1
         On Error Resume Next
-        XlsApp.activeworkbook.activesheet.cells(WordA, WordX).select()
+        XlsApp.activeworkbook.activesheet.cells(SelRow, SelColumn).select()
         On Error Resume Next
-        XlsApp.cells(WordA, WordX).select()
+        XlsApp.cells(SelRow, SelColumn).select()
     End Sub
 End Class
