@@ -201,7 +201,7 @@ Partial Public Class FFirst
         End If
 
         If a Then
-            a = GetUrlFilezise("CaseAutoGeneratorWin7.rar")
+            a = GetUrlFileSize("CaseAutoGeneratorWin7.rar")
             T1 = a
         Else
             Beep()
@@ -288,7 +288,7 @@ Partial Public Class FFirst
     End Sub
 
     Private Sub LDown2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LDown2.Click
-        a = GetUrlFilezise("DotNew.xlt")
+        a = GetUrlFileSize("DotNew.xlt")
         T2 = a
         If a Then
 

@@ -6,7 +6,7 @@ Partial Public Class FFirst
     Inherits System.Windows.Forms.Form
 
     Private Sub LDown3_Click(sender As Object, e As EventArgs) Handles LDown3.Click
-        a = GetUrlFilezise("Dot.dot")
+        a = GetUrlFileSize("Dot.dot")
         T3 = a
 
         If Not CBool(a) Then
@@ -106,7 +106,7 @@ Partial Public Class FFirst
     End Sub
 
     Private Sub LDown4_Click(sender As Object, e As EventArgs) Handles LDown4.Click
-        a = GetUrlFilezise("DotC.dot")
+        a = GetUrlFileSize("DotC.dot")
         T4 = a
 
         If Not CBool(a) Then
@@ -204,7 +204,7 @@ Partial Public Class FFirst
         Me.Enabled = True
     End Sub
     Private Sub LDown5_Click(sender As Object, e As EventArgs) Handles LDown5.Click
-        a = GetUrlFilezise("CaseAutoGen.rar")
+        a = GetUrlFileSize("CaseAutoGen.rar")
         T5 = a
 
         If Not CBool(a) Then
@@ -368,7 +368,7 @@ Partial Public Class FFirst
     End Sub
 
     Private Sub LDown6_Click(sender As Object, e As EventArgs) Handles LDown6.Click
-        a = GetUrlFilezise("DotNew.xlsm")
+        a = GetUrlFileSize("DotNew.xlsm")
         T6 = a
 
         If Not CBool(a) Then

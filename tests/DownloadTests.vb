@@ -27,7 +27,7 @@ Public Class DownloadTests
             Assert.False(File.Exists(Path.ChangeExtension(Link(2), "bak")))
         Next
         Assert.Contains("100%", Texts)
-        Assert.Equal(300001L, 读取服务器文件大小.GetUrlFilezise("DotC.dot"))
+        Assert.Equal(300001L, 读取服务器文件大小.GetUrlFileSize("DotC.dot"))
         Form.Dispose()
     End Sub
 
