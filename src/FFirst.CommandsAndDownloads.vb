@@ -163,18 +163,14 @@ Partial Public Class FFirst
 
 
     Private Function MyDown() As Boolean
-        Dim ii = mDownloadFile(UrlFile, LocalFile)
-        MyDown = ii
-
+        Return mDownloadFile(UrlFile, LocalFile)
     End Function
 
     Private Function MyAutoDown() As Boolean
-        Dim DTherad As Thread
-        Dim MyDown As ThreadStart = AddressOf MyDownNow
-        DTherad = New Thread(MyDown)
+        Dim DThread As New Thread(AddressOf MyDownNow)
         Pos = 0
         Interlocked.Increment(DownRuns)
-        DTherad.Start()
+        DThread.Start()
         MyAutoDown = True
     End Function
 
