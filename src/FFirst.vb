@@ -47,7 +47,6 @@ Partial Public Class FFirst
     Friend WithEvents TPhone As System.Windows.Forms.TextBox
     Friend WithEvents LNew As System.Windows.Forms.Label
 
-    Dim Gi As Boolean
     Dim WordVer As Int32
     Dim WordDir As String
     Dim WordI As Int64
@@ -69,11 +68,9 @@ Partial Public Class FFirst
     ''' <summary>
     ''' Every name here is Object, so member calls on them are late-bound.
     ''' </summary>
-    Dim a, Pos, INTERNET_OPEN_TYPE_PRECONFIG, opnConn, OpnInet, UpFile As Object
-    Dim CMdI As Integer
-    Dim NoNet2 As Boolean = False
+    Dim a, Pos As Object
     Dim Hard1, Hard2, SheetName As String
-    Dim BanBy, HasLoad As Boolean
+    Dim HasLoad As Boolean
 
     ''' <summary>
     ''' InitializeComponent has to run before anything touches the WithEvents fields, which stay
