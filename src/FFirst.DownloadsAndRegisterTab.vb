@@ -1,5 +1,4 @@
 Imports System.ComponentModel
-Imports System.Xml.Serialization
 
 
 Partial Public Class FFirst
@@ -37,7 +36,7 @@ Partial Public Class FFirst
                 If D1 Then
                     Pos2 = Math.Round((100 * FileLen(System.Windows.Forms.Application.ExecutablePath)) / T1, 2)
                     LDown1.Text = Pos2 & "%"
-                    If Pos2 = 100.0# Then
+                    If Pos2 = 100 Then
                         LDown1.Text = "已下载"
                         D1 = False
                     End If
@@ -46,7 +45,7 @@ Partial Public Class FFirst
                 If D2 Then
                     Pos2 = Math.Round((100 * FileLen(AppPath & "_案情录入.xlt")) / T2, 2)
                     LDown2.Text = Pos2 & "%"
-                    If Pos2 = 100.0# Then
+                    If Pos2 = 100 Then
                         LDown2.Text = "已下载"
                         D2 = False
                     End If
@@ -55,7 +54,7 @@ Partial Public Class FFirst
                 If D4 Then
                     Pos2 = Math.Round((100 * FileLen(AppPath & "_送交法院.dot")) / T4, 2)
                     LDown4.Text = Pos2 & "%"
-                    If Pos2 = 100.0# Then
+                    If Pos2 = 100 Then
                         LDown4.Text = "已下载"
                         D4 = False
                     End If
@@ -64,7 +63,7 @@ Partial Public Class FFirst
                 If D5 Then
                     Pos2 = Math.Round((100 * FileLen(AppPath & "案本软件V2.rar")) / T5, 2)
                     LDown5.Text = Pos2 & "%"
-                    If Pos2 = 100.0# Then
+                    If Pos2 = 100 Then
                         LDown5.Text = "已下载"
                         D5 = False
                     End If
@@ -74,7 +73,7 @@ Partial Public Class FFirst
                 If D6 Then
                     Pos2 = Math.Round((100 * FileLen(AppPath & "_案情录入.xlsm")) / T6, 2)
                     LDown6.Text = Pos2 & "%"
-                    If Pos2 = 100.0# Then
+                    If Pos2 = 100 Then
                         LDown6.Text = "已下载"
                         D6 = False
                     End If
@@ -136,7 +135,7 @@ Partial Public Class FFirst
                 If D1 Then
                     Pos2 = Math.Round((100 * FileLen(System.Windows.Forms.Application.ExecutablePath)) / T1, 2)
                     LDown1.Text = Pos2 & "%"
-                    If Pos2 = 100.0# Then
+                    If Pos2 = 100 Then
                         LDown1.Text = "已下载"
                         D1 = False
                     End If
@@ -145,7 +144,7 @@ Partial Public Class FFirst
                 If D2 Then
                     Pos2 = Math.Round((100 * FileLen(AppPath & "_案情录入.xlt")) / T2, 2)
                     LDown2.Text = Pos2 & "%"
-                    If Pos2 = 100.0# Then
+                    If Pos2 = 100 Then
                         LDown2.Text = "已下载"
                         D2 = False
                     End If
@@ -154,7 +153,7 @@ Partial Public Class FFirst
                 If D3 Then
                     Pos2 = Math.Round((100 * FileLen(AppPath & "_标准案本.dot")) / T3, 2)
                     LDown3.Text = Pos2 & "%"
-                    If Pos2 = 100.0# Then
+                    If Pos2 = 100 Then
                         LDown3.Text = "已下载"
                         D3 = False
                     End If
@@ -164,7 +163,7 @@ Partial Public Class FFirst
                 If D5 Then
                     Pos2 = Math.Round((100 * FileLen(AppPath & "案本软件V2.rar")) / T5, 2)
                     LDown5.Text = Pos2 & "%"
-                    If Pos2 = 100.0# Then
+                    If Pos2 = 100 Then
                         LDown5.Text = "已下载"
                         D5 = False
                     End If
@@ -174,7 +173,7 @@ Partial Public Class FFirst
                 If D6 Then
                     Pos2 = Math.Round((100 * FileLen(AppPath & "_案情录入.xlsm")) / T6, 2)
                     LDown6.Text = Pos2 & "%"
-                    If Pos2 = 100.0# Then
+                    If Pos2 = 100 Then
                         LDown6.Text = "已下载"
                         D6 = False
                     End If
@@ -227,7 +226,6 @@ Partial Public Class FFirst
             MyAutoDown()
             D5 = True
 
-11:
             Do
                 DownRunning = DownRuns > 0
                 Pos = Math.Round((100 * FileLen(AppPath & "案本软件V2.rar")) / a, 2)
@@ -236,7 +234,7 @@ Partial Public Class FFirst
                 If D1 Then
                     Pos2 = Math.Round((100 * FileLen(System.Windows.Forms.Application.ExecutablePath)) / T1, 2)
                     LDown1.Text = Pos2 & "%"
-                    If Pos2 = 100.0# Then
+                    If Pos2 = 100 Then
                         LDown1.Text = "已下载"
                         D1 = False
                     End If
@@ -245,7 +243,7 @@ Partial Public Class FFirst
                 If D2 Then
                     Pos2 = Math.Round((100 * FileLen(AppPath & "_案情录入.xlt")) / T2, 2)
                     LDown2.Text = Pos2 & "%"
-                    If Pos2 = 100.0# Then
+                    If Pos2 = 100 Then
                         LDown2.Text = "已下载"
                         D2 = False
                     End If
@@ -254,7 +252,7 @@ Partial Public Class FFirst
                 If D3 Then
                     Pos2 = Math.Round((100 * FileLen(AppPath & "_标准案本.dot")) / T3, 2)
                     LDown3.Text = Pos2 & "%"
-                    If Pos2 = 100.0# Then
+                    If Pos2 = 100 Then
                         LDown3.Text = "已下载"
                         D3 = False
                     End If
@@ -263,7 +261,7 @@ Partial Public Class FFirst
                 If D4 Then
                     Pos2 = Math.Round((100 * FileLen(AppPath & "_送交法院.dot")) / T4, 2)
                     LDown4.Text = Pos2 & "%"
-                    If Pos2 = 100.0# Then
+                    If Pos2 = 100 Then
                         LDown4.Text = "已下载"
                         D4 = False
                     End If
@@ -273,7 +271,7 @@ Partial Public Class FFirst
                 If D6 Then
                     Pos2 = Math.Round((100 * FileLen(AppPath & "_案情录入.xlsm")) / T6, 2)
                     LDown6.Text = Pos2 & "%"
-                    If Pos2 = 100.0# Then
+                    If Pos2 = 100 Then
                         LDown6.Text = "已下载"
                         D6 = False
                     End If
@@ -399,7 +397,7 @@ Partial Public Class FFirst
                 If D1 Then
                     Pos2 = Math.Round((100 * FileLen(System.Windows.Forms.Application.ExecutablePath)) / T1, 2)
                     LDown1.Text = Pos2 & "%"
-                    If Pos2 = 100.0# Then
+                    If Pos2 = 100 Then
                         LDown1.Text = "已下载"
                         D1 = False
                     End If
@@ -408,7 +406,7 @@ Partial Public Class FFirst
                 If D2 Then
                     Pos2 = Math.Round((100 * FileLen(AppPath & "_案情录入.xlt")) / T2, 2)
                     LDown2.Text = Pos2 & "%"
-                    If Pos2 = 100.0# Then
+                    If Pos2 = 100 Then
                         LDown2.Text = "已下载"
                         D2 = False
                     End If
@@ -417,7 +415,7 @@ Partial Public Class FFirst
                 If D3 Then
                     Pos2 = Math.Round((100 * FileLen(AppPath & "_标准案本.dot")) / T3, 2)
                     LDown3.Text = Pos2 & "%"
-                    If Pos2 = 100.0# Then
+                    If Pos2 = 100 Then
                         LDown3.Text = "已下载"
                         D3 = False
                     End If
@@ -426,7 +424,7 @@ Partial Public Class FFirst
                 If D4 Then
                     Pos2 = Math.Round((100 * FileLen(AppPath & "_送交法院.dot")) / T4, 2)
                     LDown4.Text = Pos2 & "%"
-                    If Pos2 = 100.0# Then
+                    If Pos2 = 100 Then
                         LDown4.Text = "已下载"
                         D4 = False
                     End If
@@ -435,7 +433,7 @@ Partial Public Class FFirst
                 If D5 Then
                     Pos2 = Math.Round((100 * FileLen(AppPath & "案本软件V2.rar")) / T5, 2)
                     LDown5.Text = Pos2 & "%"
-                    If Pos2 = 100.0# Then
+                    If Pos2 = 100 Then
                         LDown5.Text = "已下载"
                         D5 = False
                     End If
