@@ -1,4 +1,4 @@
-' Issue 4: the download links and the update check against the update server stand-in.
+' The download links and the update check against the update server stand-in.
 Public Class DownloadTests
     Private Const Old As String = "2015-05-24 15:48:04"
 

@@ -1,4 +1,4 @@
-' Issue 2: the window's start, the machine code, copying it, registering and the input boxes.
+' The window's start, the machine code, copying it, registering and the input boxes.
 Public Class RegisterTabTests
     <Fact>
     Public Sub StartShowsTabsAboutMachineCodeAndTheFilesOwnTimes()

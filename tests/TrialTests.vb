@@ -1,4 +1,4 @@
-' Issue 3: 试用 through the Excel and Word stand-ins: countdown and expiry, generating a case
+' 试用 through the Excel and Word stand-ins: countdown and expiry, generating a case
 ' document, Open, CloseDoc and Exit.
 Public Class TrialTests
     <Fact>
